@@ -240,7 +240,7 @@ Namespace Excel
     End Class
 
     Public Class Series
-        Public DataLabels As XlDataLabelsType? = Nothing
+        Public DataLabels As XlDataLabelsType?
 
         Public Sub ApplyDataLabels(ByVal type As XlDataLabelsType)
             DataLabels = type
