@@ -100,7 +100,6 @@ Public Class Form1
         Dim ArrayOfOdds(20, 300) As Integer
         Dim PObjRanageOfOdds As Excel.Range = objSheet.Range("A1:IG21")
         Dim reader As System.IO.StreamReader
-        reader = New System.IO.StreamReader("c:\a_yatterkeba.txt", System.Text.Encoding.Default)
         Dim lastPlace As String
         ' The file numbers venues from zero and the box from one, so an entry of 1 matches field
         ' value 0.
@@ -114,7 +113,9 @@ Public Class Form1
         'おっずデータを配列にする
         '作成する時間の開始-2目まで
         reader = New System.IO.StreamReader("c:\a_yatterkeba.txt", System.Text.Encoding.Default)
-        While reader.Peek() <> -1
+        Max_Row = 0
+        ' Reading stops once the last column of ArrayOfOdds is kept.
+        While reader.Peek() <> -1 And WhereToStart <= UBound(ArrayOfOdds, 2)
 
 
             '無限ループ防止用
@@ -137,7 +138,6 @@ Public Class Form1
 
                 i = 3
                 Odds_temp = ""
-                Max_Row = 0
                 Do
                     ' Fields after the third come as horse, odds pairs. A line with no pairs takes
                     ' back the column advance made below.
@@ -157,13 +157,11 @@ Public Class Form1
                         WhereToStart = WhereToStart - 1
                         Exit Do
                     End If
-                    ' The horse number is the row index, so it must be 1 to 20. The column must
-                    ' stay within 300.
+                    ' The horse number is the row index, so it must be 1 to 20.
                     ArrayOfOdds(arrayBuf(i), WhereToStart) = IDX
 
 
-                    ' Max_Row is reset for each line, so in the end it holds the highest horse
-                    ' number of the last matched line.
+                    ' Max_Row holds the highest horse number of all matched lines.
                     If Max_Row <= CInt(arrayBuf(i)) Then
                         Max_Row = CInt(arrayBuf(i))
                     End If
@@ -174,7 +172,7 @@ Public Class Form1
 
 
                 '値段が一緒の場合も見ない
-                If lastPlace = Odds_temp Then
+                If Odds_temp <> "" And lastPlace = Odds_temp Then
                     WhereToStart = WhereToStart - 1
                 End If
 
@@ -393,9 +391,11 @@ Public Class Form1
         On Error GoTo uke
         pMsg = reader.ReadToEnd()
         reader.Close()
+        readFile = True
         Exit Function
 
 uke:
+        reader.Close()
         Exit Function
     End Function
 
@@ -407,7 +407,7 @@ uke:
         'SMTPサーバーを指定
         System.Web.Mail.SmtpMail.SmtpServer = "mail.odds.example"
         ' メールを送信する 
-        System.Web.Mail.SmtpMail.Send("sender@odds.example", "notify@odds.example", "oddsFlow", honbun)
+        System.Web.Mail.SmtpMail.Send("sender@odds.example", "notify@odds.example", title, honbun)
         Exit Sub
 
 NoSendMail:

@@ -53,15 +53,25 @@ Public Class Form1Tests
     <Fact>
     Public Sub ExcelExportKeepsOnlyNewValidSnapshotsOfTheRace()
         Dim sheet As ExcelWorksheet = ExportOdds("1", "1",
+            "08:59:50,0,1",
             "09:00:00,0,1,1,2.0,2,4.0",
             "09:00:10,1,1,1,7.0,2,7.0",
             "09:00:20,0,1,1,2.0,2,4.0",
             "09:00:30,0,1,1,2.5,2,0",
             "09:00:40,0,1,1,2.2,2,4.4",
-            "09:00:50,0,2,1,8.0,2,8.0")
+            "09:00:50,0,2,1,8.0,2,8.0",
+            "09:01:00,0,1")
 
         Assert.Equal(New Object() {3600.0, 3640.0, Nothing}, New Object() {sheet.Cells("A1").Value, sheet.Cells("B1").Value, sheet.Cells("C1").Value})
         Assert.Equal(New Object() {20.0, 22.0, 40.0, 44.0}, New Object() {sheet.Cells("A2").Value, sheet.Cells("B2").Value, sheet.Cells("A3").Value, sheet.Cells("B3").Value})
+
+        ' 302 new snapshots: the table keeps the first 301 of them.
+        Dim lines(301) As String
+        For n As Integer = 0 To 301
+            lines(n) = String.Format("09:{0:00}:{1:00},0,1,1,{2}", n \ 60, n Mod 60, n + 1)
+        Next
+        sheet = ExportOdds("1", "1", lines)
+        Assert.Equal(New Object() {3840.0, 2410.0}, New Object() {sheet.Cells("IG1").Value, sheet.Cells("IG2").Value})
     End Sub
 
     ' Stands in for mail.odds.example, which /etc/hosts points at this machine, and takes one message.
@@ -97,7 +107,7 @@ Public Class Form1Tests
             End Using
             Assert.Contains("MAIL FROM: <sender@odds.example>", received)
             Assert.Contains("RCPT TO: <notify@odds.example>", received)
-            Assert.Contains("Subject: oddsFlow", received)
+            Assert.Contains("Subject: =?utf-8?B?" & Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("波の上の魔法使い")) & "?=", received)
             Assert.Contains("システム起動", received)
         Finally
             listener.Stop()
