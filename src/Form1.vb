@@ -100,7 +100,7 @@ Public Class Form1
         Dim ArrayOfOdds(20, 300) As Integer
         Dim PObjRanageOfOdds As Excel.Range = objSheet.Range("A1:IG21")
         Dim reader As System.IO.StreamReader
-        Dim lastPlace As String
+        Dim lastOdds As String
         ' The file numbers venues from zero and the box from one, so an entry of 1 matches field
         ' value 0.
         Dim nowPlace As Integer = CInt(txtPlace.Text) - 1
@@ -172,12 +172,12 @@ Public Class Form1
 
 
                 '値段が一緒の場合も見ない
-                If Odds_temp <> "" And lastPlace = Odds_temp Then
+                If Odds_temp <> "" And lastOdds = Odds_temp Then
                     WhereToStart = WhereToStart - 1
                 End If
 
                 If Odds_temp <> "" Then
-                    lastPlace = Odds_temp
+                    lastOdds = Odds_temp
                 End If
 
 
