@@ -81,7 +81,7 @@ Public Class Form1
 
 
         Dim timePast As Long
-        Dim IDX As Integer
+        Dim oddsValue As Integer
 
         Dim Max_Row As Integer
 
@@ -149,16 +149,16 @@ Public Class Form1
                     End If
 
                     ' Odds are stored times ten as whole numbers, so 3.5 becomes 35.
-                    IDX = CSng(arrayBuf(i + 1)) * 10
+                    oddsValue = CSng(arrayBuf(i + 1)) * 10
 
                     ' A zero odds value takes back the column, so the next matching line
                     ' overwrites it.
-                    If IDX = 0 Then '0のは今はない
+                    If oddsValue = 0 Then '0のは今はない
                         WhereToStart = WhereToStart - 1
                         Exit Do
                     End If
                     ' The horse number is the row index, so it must be 1 to 20.
-                    ArrayOfOdds(arrayBuf(i), WhereToStart) = IDX
+                    ArrayOfOdds(arrayBuf(i), WhereToStart) = oddsValue
 
 
                     ' Max_Row holds the highest horse number of all matched lines.
@@ -166,7 +166,7 @@ Public Class Form1
                         Max_Row = CInt(arrayBuf(i))
                     End If
 
-                    Odds_temp = Odds_temp + IDX.ToString
+                    Odds_temp = Odds_temp + oddsValue.ToString
                     i = i + 2
                 Loop
 
